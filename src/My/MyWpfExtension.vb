@@ -48,10 +48,10 @@ Module MyWpfExtension
     End Property
 
     ''' <summary>
-    ''' Visual Basic reads this attribute to expose every Window type of the project here, with
-    ''' getters going through Create__Instance__ and setters through Dispose__Instance__.
+    ''' Each Window type of the project has its property written out here, with getters going
+    ''' through Create__Instance__ and setters through Dispose__Instance__.
     ''' </summary>
-    <EditorBrowsable(EditorBrowsableState.Never), Global.Microsoft.VisualBasic.MyGroupCollection("System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
+    <EditorBrowsable(EditorBrowsableState.Never)> _
     Friend NotInheritable Class MyWindows
         ''' <summary>
         ''' ThreadStatic gives each thread its own table, and the table starts as Nothing on every

@@ -37,6 +37,11 @@ Public Class ComboBoxMesesAño
     End Sub
 
 
+    ''' <summary>
+    ''' Nombre del campo que muestra la lista; uc_controlprincipal.xaml lo fija a Nombre_Mes_Largo.
+    ''' </summary>
+    Public Property ZCampoStringSoloLectura As String
+
     Public Property ZValorToCampoEnumerado As NombreMesCompletoE
         Get
             Dim textoEnMinusculasOption As String
