@@ -12,10 +12,10 @@ Public NotInheritable Class ReproducirSonidoHelp
     End Sub
 
 #Region "IDisposable Support"
-    Private _disposedValue As Boolean
-
+    ''' <summary>
+    ''' The sound holds nothing to release.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        _disposedValue = True
     End Sub
 #End Region
 
