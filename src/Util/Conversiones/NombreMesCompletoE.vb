@@ -4,8 +4,9 @@ Namespace Util.Conversiones
 ''' Nombres completos de los meses, escritos como los lee NumeroMesToNombreMesConverter.ConvertBack.
 ''' </summary>
 Public Enum NombreMesCompletoE
-    None
-    Enero
+    ' Enum.GetNames lista por valor: None va tras Diciembre, y el primer elemento del combo es Enero.
+    None = 13
+    Enero = 1
     Febrero
     Marzo
     Abril
