@@ -82,6 +82,25 @@ Public Class IniFileTests
         Assert.Throws(Of ArchivoIniException)(Sub() ini.DeleteSection(""))
     End Sub
 
+    <Fact>
+    Public Sub NombreCompletoDeClase_DaElFicheroDeLaClaseJuntoAlEnsamblado()
+        Dim ensamblado As String = GetType(IniFile).Assembly.Location
+        Dim version As FileVersionInfo = FileVersionInfo.GetVersionInfo(ensamblado)
+        Dim datos As String = Path.Combine(Path.GetDirectoryName(ensamblado), "DatosPrograma")
+        Dim carpetaVersion As String = Path.Combine(datos, String.Format("{0}_{1}_{2}_{3}", version.FileMajorPart,
+                                                    version.FileMinorPart, version.FileBuildPart, version.FilePrivatePart))
+        Dim habiaDatos As Boolean = Directory.Exists(datos)
+        Try
+            Using iniClase As New IniFile("Espacio.De.Nombres.ClasePrueba")
+                Assert.Equal(Path.Combine(carpetaVersion, "ClasePrueba.ini"), iniClase.IniFileInfo.FullName)
+                Assert.True(File.Exists(iniClase.IniFileInfo.FullName))
+            End Using
+        Finally
+            File.Delete(Path.Combine(carpetaVersion, "ClasePrueba.ini"))
+            If Not habiaDatos AndAlso Directory.Exists(datos) Then Directory.Delete(datos, True)
+        End Try
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         ini.Dispose()
         Directory.Delete(carpeta, True)

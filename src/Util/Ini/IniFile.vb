@@ -269,7 +269,7 @@ Public Class IniFile
 
         ' Se puede proporcionar o no el NombreCompletoClase, peor para el resultado final sólo nos interesa el nombre no el espacio
         If nombreClase.IndexOf("."c) <> -1 Then
-            nombreClase = Path.GetFileNameWithoutExtension(nombreClase)
+            nombreClase = nombreClase.Substring(nombreClase.LastIndexOf("."c) + 1)
         End If
 
         ' Preparar los diferentes variables para acceder a las carpetas
