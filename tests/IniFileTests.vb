@@ -30,8 +30,10 @@ Public Class IniFileTests
         ini.WriteValue("Numeros", "Entero", -12345)
         ini.WriteValue("Numeros", "Doble", 2.5)
         ini.WriteValue("Numeros", "Booleano", True)
+        ini.WriteValue("Numeros", "Exponente", 1.5E-10)
         Assert.Equal(-12345, ini.GetInt32("Numeros", "Entero", 0))
         Assert.Equal(2.5, ini.GetDouble("Numeros", "Doble", 0))
+        Assert.Equal(1.5E-10, ini.GetDouble("Numeros", "Exponente", 0))
         Assert.True(ini.GetBoolean("Numeros", "Booleano", False))
     End Sub
 

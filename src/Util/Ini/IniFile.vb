@@ -573,8 +573,8 @@ Public Class IniFile
 
     ''' <summary>
     ''' Returns 0, not valorPorDefecto, when the stored text does not parse, for example abc.
-    ''' Parsing uses the current culture with NumberStyles.Number, so values must be written and
-    ''' read under the same culture.
+    ''' Parsing uses the current culture with NumberStyles.Number and exponents, so values must be
+    ''' written and read under the same culture.
     ''' </summary>
     Public Function GetDouble(ByVal seccion As String, ByVal clave As String, ByVal valorPorDefecto As Double) As Double
 
@@ -597,7 +597,7 @@ Public Class IniFile
             ' sin embargo hay que asignar el valor de la devolución a un valor predeterminado
             ' porque en caso de error la función asignará Valor=Nothing
 
-            If Double.TryParse(sCadena, NumberStyles.Number, cultura, retorno) = False Then
+            If Double.TryParse(sCadena, NumberStyles.Number Or NumberStyles.AllowExponent, cultura, retorno) = False Then
                 retorno = 0
             End If
 
