@@ -89,7 +89,7 @@ Public Class ComboBoxMesesAño
                     Next
 
                     If existe Then
-                        Me.SelectedValue = Value
+                        Me.SelectedIndex = indice
                     Else
                         Me.SelectedIndex = -1
                     End If
