@@ -151,7 +151,7 @@ Class UC_ControlPrincipal
                     Case = DocumentoQueImprimoE.UnMes
                         Imprimo_UnMes_EnNotePad(paramAño, paramMes)
                     Case = DocumentoQueImprimoE.DoceMeses
-                        Imprimo_DoceMeses_EnImpresora(paramAño)
+                        Imprimo_DoceMes_EnNotePad(paramAño, paramMes)
                 End Select
 
             Case = DondeImprimoE.Impresora
@@ -230,7 +230,17 @@ Class UC_ControlPrincipal
     End Sub
 
     Private Sub Imprimo_DoceMes_EnNotePad(paramAño As Integer, paramMes As Integer)
-
+        Try
+            Using ITU = New GeneradorCalendarios
+                Dim textoParaNotepad As String = String.Empty
+                For numeroMes As Integer = 1 To 12
+                    textoParaNotepad &= ITU.GeneraCalendarioMensualUnaHojaMensualAsArrayCadena(paramAño, numeroMes)
+                Next
+                WpfLanzarNotepad.MostarTextoToNotePad(textoParaNotepad)
+            End Using
+        Catch ex As Exception
+            WpfLanzarNotepad.MostarTextoToNotePad(ex.Message)
+        End Try
     End Sub
 
     Private Sub Imprimo_DoceMeses_EnImpresora(paramAño As Integer)
