@@ -80,7 +80,7 @@ Partial Public Class UC_StatusBar2018
         Dim control As UC_StatusBar2018 = TryCast(target, UC_StatusBar2018)
         ' acces control's properties using control variable
         control.ZAñoCreacion = CType(e.NewValue, Integer)
-        control.ResetTextoBarra()
+        control.Reset()
     End Sub
 
     ''' <summary>
@@ -91,8 +91,8 @@ Partial Public Class UC_StatusBar2018
     End Sub
 
     ''' <summary>
-    ''' Writes only the label, not the UserControl content; Loaded and Reset overwrite whatever is
-    ''' set here.
+    ''' Writes only the label, not the UserControl content; Loaded, Reset and a new ZAñoCreacion
+    ''' overwrite whatever is set here.
     ''' </summary>
     Public Property Content As String
         Get
