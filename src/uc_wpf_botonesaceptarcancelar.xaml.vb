@@ -133,8 +133,9 @@ Partial Public Class UC_Wpf_BotonesAceptarCancelar
     ''' <remarks></remarks>
     Private Sub ButtonAceptar_IsEnabledChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles ButtonAceptar.IsEnabledChanged
         ' Mirrors the button state back; the property callback sets the same value on the button,
-        ' and unchanged values raise no further change, so the two do not loop.
-        ZBotonAceptarIsEnabled = CType(e.NewValue, Boolean)
+        ' and unchanged values raise no further change, so the two do not loop. A state inherited
+        ' from a disabled parent, which disables this control first, is not mirrored.
+        If Me.IsEnabled Then ZBotonAceptarIsEnabled = CType(e.NewValue, Boolean)
     End Sub
 
     ''' <summary>
