@@ -485,17 +485,18 @@ Public Class GeneradorCalendarios
     Private Shared Function GetTextoPieCalendario() As String
         Dim fmtInteger As IFormatProvider = System.Globalization.CultureInfo.CurrentCulture
 
+        Dim ahora As DateTime = DateTime.UtcNow
         Using swBuffer As New IO.StringWriter(fmtInteger)
 
             swBuffer.WriteLine("    TordaLio. @ Calendarios V.{0}", GeneradorCalendarios.ProductVersion)
             swBuffer.WriteLine("    mailto:contacto@calendarios.example")
             swBuffer.WriteLine("    Generado: {0,4}/{1,2:00}/{2,2:00} T {3,2:00}:{4,2:00}:{5,2:00}Z",
-                          DateTime.UtcNow.Year,
-                          DateTime.UtcNow.Month,
-                          DateTime.UtcNow.Day,
-                          DateTime.UtcNow.Hour,
-                          DateTime.UtcNow.Minute,
-                          DateTime.UtcNow.Second
+                          ahora.Year,
+                          ahora.Month,
+                          ahora.Day,
+                          ahora.Hour,
+                          ahora.Minute,
+                          ahora.Second
                           )
             swBuffer.WriteLine("   {0} ", "'/ Eof")
 
