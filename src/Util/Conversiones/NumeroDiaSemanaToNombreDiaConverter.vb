@@ -54,11 +54,10 @@ Friend Class NumeroDiaSemanaToNombreDiaConverter
         End If
 
         Dim nombreDiaSemana As String
-        nombreDiaSemana = paramNombreDiaSemana
-        ' Accents are replaced before ToUpper, so only lowercase á and é are handled. An uppercase
-        ' É stays as it is and does not match.
-        nombreDiaSemana = nombreDiaSemana.Replace("á"c, "a"c)
-        nombreDiaSemana = nombreDiaSemana.Replace("é"c, "e"c)
+        nombreDiaSemana = paramNombreDiaSemana.ToUpper()
+        ' Accents are replaced after ToUpper, so á, Á, é and É are all handled.
+        nombreDiaSemana = nombreDiaSemana.Replace("Á"c, "A"c)
+        nombreDiaSemana = nombreDiaSemana.Replace("É"c, "E"c)
         nombreDiaSemana = nombreDiaSemana.Trim().ToUpper()
 
 
