@@ -133,8 +133,8 @@ Class UC_ControlPrincipal
             Dim strNombre As String = elNombreMes.ToString
             Dim objConverter As New Util.Conversiones.NumeroMesToNombreMesConverter
             ' The combo's month name is turned back into its month number. paramMes stays 0 unless
-            ' one month is chosen.
-            paramMes = objConverter.ConvertBack(strNombre)
+            ' one month is chosen; None keeps 0, which the output routine reports as out of range.
+            If elNombreMes <> NombreMesCompletoE.None Then paramMes = objConverter.ConvertBack(strNombre)
         End If
 
         If Me.RadioButtonImprimirCalendarioDoceMeses.IsChecked Then
