@@ -72,7 +72,7 @@ Public Class GeneradorCalendarios
         If (primerDiaDeLaSemana = 0) Then
             primerDiaDeLaSemana = 7
         End If
-        Dim ultimoDiaDelMetes As Integer = DateTime.DaysInMonth(año, numeroMes)
+        Dim ultimoDiaDelMes As Integer = DateTime.DaysInMonth(año, numeroMes)
 
         Dim diaActualDelMes As Integer = 1
 
@@ -86,7 +86,7 @@ Public Class GeneradorCalendarios
                 calendarioMensual(f, columnaActual) = String.Format("{0:00}", diaActualDelMes)
                 columnaActual = columnaActual + 1
                 diaActualDelMes = diaActualDelMes + 1
-                If (diaActualDelMes > ultimoDiaDelMetes) Then
+                If (diaActualDelMes > ultimoDiaDelMes) Then
                     Exit For
                 End If
             Loop
@@ -148,7 +148,7 @@ Public Class GeneradorCalendarios
         Dim siguienteLunes As Integer = siguienteLunesDeCorreccion + 7
         Dim numeroSemana As Integer
         Dim filaNumeroSemana As Integer = 2
-        Do Until siguienteLunes > ultimoDiaDelMetes
+        Do Until siguienteLunes > ultimoDiaDelMes
 
             numeroSemana = calendario.GetWeekOfYear(New DateTime(año, numeroMes, siguienteLunes), formatInfo.CalendarWeekRule, formatInfo.FirstDayOfWeek)
 
@@ -197,7 +197,7 @@ Public Class GeneradorCalendarios
 
         sbCalendarioResultado(1) = formatoSemanaVacia
         Dim diaDeSemana As Integer
-        Dim dia2 As Integer
+        Dim filaResultado As Integer
         Using convert As New Conversiones.NumeroDiaSemanaToAbreviaturaDiaConverter
             For diaDeSemana = 1 To 7
                 sbCalendarioResultado(1) += String.Format(fmtInteger, formatoDiaSemanaVacio, convert.Convert(diaDeSemana))
@@ -205,15 +205,15 @@ Public Class GeneradorCalendarios
         End Using
 
         For i As Integer = cm.GetLowerBound(0) To cm.GetUpperBound(0)
-            dia2 = i + 2
+            filaResultado = i + 2
             ' A row with no week number becomes 26 spaces, so the column width stays fixed.
             If (cm(i, 0) = String.Empty) Then
-                sbCalendarioResultado(dia2) = celdaDeNumerodeSemanaVacia
+                sbCalendarioResultado(filaResultado) = celdaDeNumerodeSemanaVacia
 
             Else
-                sbCalendarioResultado(dia2) += String.Format(fmtInteger, formatoNumSemana, cm(i, 0))
+                sbCalendarioResultado(filaResultado) += String.Format(fmtInteger, formatoNumSemana, cm(i, 0))
                 For j As Integer = cm.GetLowerBound(1) + 1 To cm.GetUpperBound(1)
-                    sbCalendarioResultado(dia2) += String.Format(fmtInteger, formatoDiaSemanaVacio, cm(i, j))
+                    sbCalendarioResultado(filaResultado) += String.Format(fmtInteger, formatoDiaSemanaVacio, cm(i, j))
 
                 Next
             End If

@@ -66,9 +66,9 @@ Public Class ImpresionCalendarioAnualFixedDocument
         ' Agregar la página de contenido a la colección de páginas del FixedDocument.
         fixedDoc.Pages.Add(pageContent1)
 
-        Dim descrioucionImpresion As String
-        descrioucionImpresion = String.Format("Calendario del año [{0}] ", paramAño)
-        dialog.PrintDocument(fixedDoc.DocumentPaginator, descrioucionImpresion)
+        Dim descripcionImpresion As String
+        descripcionImpresion = String.Format("Calendario del año [{0}] ", paramAño)
+        dialog.PrintDocument(fixedDoc.DocumentPaginator, descripcionImpresion)
 
 
     End Sub

@@ -17,28 +17,28 @@ Friend Class NumeroDiaSemanaToNombreDiaConverter
 
     Public Function Convert(numeroDiaSemana As Integer) As String
 
-        Dim nombreDiaHmmmmjjj As String = String.Empty
+        Dim nombreDia As String = String.Empty
 
         Select Case numeroDiaSemana
             Case 1
-                nombreDiaHmmmmjjj = "Lunes"
+                nombreDia = "Lunes"
             Case 2
-                nombreDiaHmmmmjjj = "Martes"
+                nombreDia = "Martes"
             Case 3
-                nombreDiaHmmmmjjj = "Miércoles"
+                nombreDia = "Miércoles"
             Case 4
-                nombreDiaHmmmmjjj = "Jueves"
+                nombreDia = "Jueves"
             Case 5
-                nombreDiaHmmmmjjj = "Viernes"
+                nombreDia = "Viernes"
             Case 6
-                nombreDiaHmmmmjjj = "Sábado"
+                nombreDia = "Sábado"
             Case 7
-                nombreDiaHmmmmjjj = "Domingo"
+                nombreDia = "Domingo"
             Case Else
                 Throw New ArgumentOutOfRangeException("numeroDiaSemana", numeroDiaSemana, "El día de la semana debe estar comprendido entre 1(lunes) y 7 (Domingo)")
         End Select
 
-        Return nombreDiaHmmmmjjj
+        Return nombreDia
     End Function
 
     ''' <summary>

@@ -21,38 +21,38 @@ Friend Class NumeroMesToNombreMesConverter
     ''' <param name="numeroMes">es el Número que representa al mes (1-12), devuelve el nombre completo del mes Ej, Enero, Febrero</param>
     Public Function Convert(numeroMes As Integer) As String
 
-        Dim mesHmmmmjjj As String = String.Empty
+        Dim nombreMes As String = String.Empty
 
         Select Case numeroMes
             Case 1
-                mesHmmmmjjj = "Enero"
+                nombreMes = "Enero"
             Case 2
-                mesHmmmmjjj = "Febrero"
+                nombreMes = "Febrero"
             Case 3
-                mesHmmmmjjj = "Marzo"
+                nombreMes = "Marzo"
             Case 4
-                mesHmmmmjjj = "Abril"
+                nombreMes = "Abril"
             Case 5
-                mesHmmmmjjj = "Mayo"
+                nombreMes = "Mayo"
             Case 6
-                mesHmmmmjjj = "Junio"
+                nombreMes = "Junio"
             Case 7
-                mesHmmmmjjj = "Julio"
+                nombreMes = "Julio"
             Case 8
-                mesHmmmmjjj = "Agosto"
+                nombreMes = "Agosto"
             Case 9
-                mesHmmmmjjj = "Septiembre"
+                nombreMes = "Septiembre"
             Case 10
-                mesHmmmmjjj = "Octubre"
+                nombreMes = "Octubre"
             Case 11
-                mesHmmmmjjj = "Noviembre"
+                nombreMes = "Noviembre"
             Case 12
-                mesHmmmmjjj = "Diciembre"
+                nombreMes = "Diciembre"
             Case Else
                 Throw New ArgumentOutOfRangeException("numeroMes", numeroMes, "El numero que representa a un mes debe estar comprendido entre 1(Enero) y 12(Diciembre)")
         End Select
 
-        Return mesHmmmmjjj
+        Return nombreMes
 
     End Function
 

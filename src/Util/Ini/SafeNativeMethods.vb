@@ -76,7 +76,7 @@ Friend NotInheritable Class SafeNativeMethods
                                                           (ByVal lpApplicationName As String, _
                                                            ByVal lpKeyName As String, _
                                                            ByVal lpDefault As String, _
-                                                           ByVal lpRetrundeString As String, _
+                                                           ByVal lpReturnedString As String, _
                                                            ByVal nSize As Integer, _
                                                            ByVal lpFileName As String) As Integer
 
@@ -211,7 +211,7 @@ Friend NotInheritable Class SafeNativeMethods
     Friend Shared Function GetPrivateProfileString(ByVal lpApplicationName As String, _
                                                    ByVal lpKeyName As String, _
                                                    ByVal lpDefault As String, _
-                                                   <Out()> ByRef lpRetrundeString As String, _
+                                                   <Out()> ByRef lpReturnedString As String, _
                                                    ByVal nSize As Integer, _
                                                    ByVal lpFileName As String) As Integer
 
@@ -219,7 +219,7 @@ Friend NotInheritable Class SafeNativeMethods
         ' The Ansi form converts through the system code page, so characters outside it do not
         ' survive the round trip. IniFile writes characters above 255 as #code# escapes so that
         ' they come back intact.
-        Return GetPrivateProfileStringPrivada(lpApplicationName, lpKeyName, lpDefault, lpRetrundeString, nSize, lpFileName)
+        Return GetPrivateProfileStringPrivada(lpApplicationName, lpKeyName, lpDefault, lpReturnedString, nSize, lpFileName)
 
     End Function
 
