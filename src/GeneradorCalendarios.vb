@@ -76,7 +76,7 @@ Public Class GeneradorCalendarios
 
         Dim diaActualDelMes As Integer = 1
 
-        Dim columnaActual As Integer = CInt(primerDiaDeLaSemana)
+        Dim columnaActual As Integer = primerDiaDeLaSemana
 
         ' Relleno el calendario mensual
         For f As Integer = calendarioMensual.GetLowerBound(0) To calendarioMensual.GetUpperBound(0)
@@ -92,8 +92,6 @@ Public Class GeneradorCalendarios
             Loop
             ' esta es la siguiente fila
             columnaActual = calendarioMensual.GetLowerBound(1) + 1
-
-            columnaActual = 1
         Next
 
 
@@ -118,7 +116,7 @@ Public Class GeneradorCalendarios
         ' This is the day of month of the first Monday after the 1st, which is where row 1 starts.
         ' Example: the 1st is a Wednesday (3), so row 1 starts on Monday the 6th. If the 1st is a
         ' Monday, row 1 starts on the 8th.
-        Select Case (CInt(primerDiaDeLaSemana))
+        Select Case primerDiaDeLaSemana
             Case 7
                 siguienteLunesDeCorreccion = 2
             Case 6
@@ -172,7 +170,6 @@ Public Class GeneradorCalendarios
                                                 numeroMes As Integer) As String()
 
         Dim cm(,) As String = Me.GeneraCalendarioMensualAsArray(año, numeroMes)
-        Dim sepHorizontal As New String("-"c, 5 * 8)
 
         Dim fmtInteger As IFormatProvider = System.Globalization.CultureInfo.CurrentCulture
 
@@ -232,7 +229,6 @@ Public Class GeneradorCalendarios
         Dim cm As String(,) = Me.GeneraCalendarioMensualAsArray(año, numeroMes)
         Dim anchoCelda As Integer = 11
         Dim anchoVentana As Integer = 8
-        Dim sepHorizontal As New String("-"c, 10 * 8)
 
         Dim fmtInteger As IFormatProvider = System.Globalization.CultureInfo.CurrentCulture
 
@@ -333,8 +329,6 @@ Public Class GeneradorCalendarios
                               año As Integer,
                               numeroMes As Integer) Implements IGeneradorCalendarios.SaveCalendario
 
-        Dim fmtInteger As IFormatProvider = System.Globalization.CultureInfo.CurrentCulture
-
         Dim cadenaCalendarioEnArray As String()
 
         cadenaCalendarioEnArray = Me.GeneraCalendarioMensualPorSemanasAsArrayCadena(año, numeroMes)
@@ -382,7 +376,6 @@ Public Class GeneradorCalendarios
     End Sub
     Public Sub SaveCalendario(nombreFichero As System.IO.FileInfo,
                               año As Integer) Implements IGeneradorCalendarios.SaveCalendario
-        Dim fmtInteger As IFormatProvider = System.Globalization.CultureInfo.CurrentCulture
 
         Dim calendario As String = Me.GetCalendario(año)
 
