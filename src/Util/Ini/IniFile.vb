@@ -561,13 +561,13 @@ Public Class IniFile
     ''' </summary>
     ''' 
     ''' <remarks>
-    ''' Se obtiene a partir del método ConvertFromUtf32(0), que devuelve una cadena con el carácter nulo
+    ''' Es ControlChars.NullChar, el carácter de código 0
     ''' </remarks>
     ''' 
     Private Shared Function NullChar() As Char
         ' Every read buffer is filled with this character, and it separates the entries in section
         ' lists.
-        Return CChar([Char].ConvertFromUtf32(0))
+        Return ControlChars.NullChar
     End Function
 
 
@@ -975,9 +975,9 @@ Public Class IniFile
             ' fails.
             Me.EscribirFechaModificacionEnINI()
 
-            Dim mk_NewLine As Char = CChar([Char].ConvertFromUtf32(13))
-            Dim mk_LineFeed As Char = CChar([Char].ConvertFromUtf32(10))
-            Dim mk_NullChar As Char = CChar([Char].ConvertFromUtf32(0))
+            Dim mk_NewLine As Char = ControlChars.Cr
+            Dim mk_LineFeed As Char = ControlChars.Lf
+            Dim mk_NullChar As Char = ControlChars.NullChar
 
             ' Sustituir los saltos de línea por caracteres nulos
             valor = valor.Replace(mk_NewLine, mk_NullChar)
